@@ -1,0 +1,183 @@
+Imports System.Data
+Imports System.Data.SqlClient
+Imports System.Data.Odbc
+
+''' <summary>
+''' Program-wide state shared by every form and class; the date helpers below all return text
+''' produced by cambiar_fecha.
+''' </summary>
+Module General
+
+
+    Public ObjetoLibreriasbis As SL.LibAccesoBD
+    Public Objetolib As LibAcceso.LibAccesoBD
+    Public ObjLib As LibLoadDB.LibAccesoBD
+
+    Public ficheroTarifa As String
+    Public ficheroNombreTarifa As String
+    Public fichero_HastaMes As String
+    Public fichero_temporadas As String
+    Public fichero_ReservasSimultaneas As String
+    Public fichero_ConfiguracionNocheSemanas As String
+    Public fichero_Precio As String
+    Public fichero_suplementos As String
+    Public ficheroConfiguracion As String
+
+    Public ficheroMmprecio As String
+
+
+    Public gDeclaraarrayConfigTar() As Configuracionhotel
+
+    Public VstrServidor As String
+    Public grstEmp As Empresa
+    Public grstPai As Paises
+    Public grstPob As Poblaciones
+    Public grstPte As NParaTempo
+
+    Public grstAno As Ano
+    Public GrstTar As Tarifas
+    Public GrstVen As Ventas
+    Public GrstTem As Temporadas
+    Public GrstGru As GruEmp
+    Public GrstSeg As Segmentacion
+
+    'Objeto Nº DeInformes
+    Public gObjBrirerel As Infortourgeneral
+
+
+    Public gArrayDatosHotel() As DatosHotel
+
+
+    Public VstrSer As String
+    Public vstrBdLoad As String
+
+    Public gDeclaraarray() As Parametros
+
+    Dim gDs As DataSet
+
+
+    Private _aDir_Base As String
+    Private _aDir_Trabajo As String
+
+    Private _ConfigTransporte As ConfigTransporte
+
+
+    Public gArrayTTK() As TTKs
+
+    Public gDeclaraarrayDC() As DCs
+
+    Public gDeclaraarrayModelos() As Modelo
+
+    Public JoyaLibreriabis As SL.LibAccesoBD
+    Public JoyaLibreria As LibAcceso.LibAccesoBD
+    Public gVstrLoadDB As String
+    Public objLIBLOADDBAC As LibLoadDB.LibAccesoBD
+
+    Public gDeclaCodigoCombos() As ComboCodigo
+
+
+    Public Conexion As System.Data.OleDb.OleDbConnection
+    Public gArrayTablasDescargadas() As TablasCsv
+
+
+
+
+    ''Fichero
+
+    Public fichero_Acuerdo As String
+    Public fichero_Paquetes As String
+    Public fichero_PaquetesDup As String
+    Public fichero_Paquetest As String
+    Public fichero_NTart As String
+    Public fichero_cgru As String
+    Public fichero_priht As String
+    Public fichero_Descuentos As String
+    Public fichero_Mnt As String
+    Public fichero_Parametros As String
+    Public fichero_DescuentosDet As String
+    Public fichero_DescuentosSuplementos As String
+    Public fichero_tipoSuplemento As String
+    Public fichero_tipoSuplemento2 As String
+
+    Public fichero_InformacionSuplementos As String
+    Public fichero_correspondenciaSuplementos As String
+    Public fichero_tipoSuplementoCorrespondencia As String
+
+
+    Public fichero_CVn As String
+    Public fichero_freserva As String
+    Public fichero_dsmasdup As String
+    Public fichero_dsmas As String
+
+    Public fichero_RegimenAlojamiento As String
+    Public fichero_Rsegmentosdup As String
+    Public fichero_Rsegmentos As String
+
+    Public fichero_cgrupdir As String
+    Public fichero_cgrupdircrs As String
+    Public fichero_cgruttk As String
+
+    Public fichero_cgrusupup As String
+    Public fichero_cgrusup As String
+
+    Public fichero_tmpAcuerdoCorrespondencia As String
+
+
+    'tmp
+    Public fichero_tmpDescuentosPrincipal As String
+    Public fichero_tmpDescuentosDetalle As String
+    Public fichero_tmpPaquetesCorrespondencia As String
+    Public fichero_tmpPaquetes As String
+    Public fichero_tmpAcuerdo As String
+
+    'Margenes
+
+    Public tblMargenes As String
+
+    ''' <summary>
+    ''' Returns the day before the given date, e.g. 1 January 2024 gives 31 December 2023, since
+    ''' DateAdd carries the month and year over.
+    ''' </summary>
+    Public Function QuitarUnDiaaUnaFecha(ByVal fechaString As String) As String
+        Dim primerDia As Date
+        Dim resul As String
+        primerDia = cambiar_fecha(fechaString, 0, 2)
+
+        Dim DiaAnterior As Date
+        DiaAnterior = DateAdd(DateInterval.Day, -1, primerDia)
+        resul = cambiar_fecha(DiaAnterior, 2, 0)
+        QuitarUnDiaaUnaFecha = resul
+    End Function
+
+    ''' <summary>
+    ''' Returns the last day of the previous month, e.g. 15 March 2024 gives 29 February 2024, and
+    ''' 10 January gives 31 December of the year before.
+    ''' </summary>
+    Public Function QuitarUnMesaUnaFecha(ByVal fechaString As String) As String
+        Dim primerDia, ultimoMesAnterior As Date
+        Dim resul As String
+        primerDia = cambiar_fecha(fechaString, 0, 2)
+        ' Only the month and year of this result are used; the day is replaced on the next line,
+        ' so where DateAdd lands never matters.
+        ultimoMesAnterior = DateAdd(DateInterval.Month, -1, primerDia)
+        ' The text is built month/day/year, so Convert.ToDateTime reads it as intended only under
+        ' a culture that puts the month first.
+        ultimoMesAnterior = Convert.ToDateTime(ultimoMesAnterior.Month & "/" & DateTime.DaysInMonth(ultimoMesAnterior.Year, ultimoMesAnterior.Month) & "/" & ultimoMesAnterior.Year)
+        resul = cambiar_fecha(ultimoMesAnterior, 2, 0)
+        QuitarUnMesaUnaFecha = resul
+    End Function
+
+    ''' <summary>
+    ''' Returns the first day of the month, e.g. 15 March 2024 gives 1 March 2024; cambiar_fecha is
+    ''' called with 0, 1 here, not 0, 2 as above.
+    ''' </summary>
+    Public Function PrimeraFechaMes(ByVal fechaString As String) As String
+        Dim primerDia As Date
+        Dim resul As String
+        primerDia = cambiar_fecha(fechaString, 0, 1)
+        primerDia = Convert.ToDateTime(primerDia.Month & "/1/" & primerDia.Year)
+        resul = cambiar_fecha(primerDia, 2, 0)
+        PrimeraFechaMes = resul
+    End Function
+
+End Module

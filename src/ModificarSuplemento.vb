@@ -1,0 +1,6 @@
+''' <summary>
+''' Declares no members; only the type name exists in this namespace.
+''' </summary>
+Public Class ModificarSuplemento
+
+End Class
