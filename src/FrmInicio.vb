@@ -396,7 +396,7 @@ Public Class FrmInicio
                 Return &HFF00 'intensoverde
             Case Else
 
-                Return DameColorLetra = &HFF00
+                Return &HFF00
             End Select
     End Function
 End Class

@@ -1,4 +1,4 @@
-Module General
+Partial Module General
     Public letra_servidor As String
     Public conexionHsys As String
     Public conexionHotel As String

@@ -6,12 +6,9 @@ Imports System.Data.Odbc
 ''' Program-wide state shared by every form and class; the date helpers below all return text
 ''' produced by cambiar_fecha.
 ''' </summary>
-Module General
+Partial Module General
 
 
-    Public ObjetoLibreriasbis As SL.LibAccesoBD
-    Public Objetolib As LibAcceso.LibAccesoBD
-    Public ObjLib As LibLoadDB.LibAccesoBD
 
     Public ficheroTarifa As String
     Public ficheroNombreTarifa As String
@@ -26,32 +23,20 @@ Module General
     Public ficheroMmprecio As String
 
 
-    Public gDeclaraarrayConfigTar() As Configuracionhotel
 
     Public VstrServidor As String
-    Public grstEmp As Empresa
     Public grstPai As Paises
-    Public grstPob As Poblaciones
-    Public grstPte As NParaTempo
 
-    Public grstAno As Ano
     Public GrstTar As Tarifas
-    Public GrstVen As Ventas
-    Public GrstTem As Temporadas
-    Public GrstGru As GruEmp
-    Public GrstSeg As Segmentacion
 
     'Objeto Nº DeInformes
-    Public gObjBrirerel As Infortourgeneral
 
 
-    Public gArrayDatosHotel() As DatosHotel
 
 
     Public VstrSer As String
     Public vstrBdLoad As String
 
-    Public gDeclaraarray() As Parametros
 
     Dim gDs As DataSet
 
@@ -59,25 +44,16 @@ Module General
     Private _aDir_Base As String
     Private _aDir_Trabajo As String
 
-    Private _ConfigTransporte As ConfigTransporte
 
 
-    Public gArrayTTK() As TTKs
 
-    Public gDeclaraarrayDC() As DCs
 
-    Public gDeclaraarrayModelos() As Modelo
 
-    Public JoyaLibreriabis As SL.LibAccesoBD
-    Public JoyaLibreria As LibAcceso.LibAccesoBD
     Public gVstrLoadDB As String
-    Public objLIBLOADDBAC As LibLoadDB.LibAccesoBD
 
-    Public gDeclaCodigoCombos() As ComboCodigo
 
 
     Public Conexion As System.Data.OleDb.OleDbConnection
-    Public gArrayTablasDescargadas() As TablasCsv
 
 
 
@@ -133,21 +109,6 @@ Module General
     'Margenes
 
     Public tblMargenes As String
-
-    ''' <summary>
-    ''' Returns the day before the given date, e.g. 1 January 2024 gives 31 December 2023, since
-    ''' DateAdd carries the month and year over.
-    ''' </summary>
-    Public Function QuitarUnDiaaUnaFecha(ByVal fechaString As String) As String
-        Dim primerDia As Date
-        Dim resul As String
-        primerDia = cambiar_fecha(fechaString, 0, 2)
-
-        Dim DiaAnterior As Date
-        DiaAnterior = DateAdd(DateInterval.Day, -1, primerDia)
-        resul = cambiar_fecha(DiaAnterior, 2, 0)
-        QuitarUnDiaaUnaFecha = resul
-    End Function
 
     ''' <summary>
     ''' Returns the last day of the previous month, e.g. 15 March 2024 gives 29 February 2024, and

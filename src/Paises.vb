@@ -7,7 +7,7 @@ Public Class Paises
     ''' query fails.
     ''' </summary>
     Function NombrePais(ByVal Idpais As Integer) As String
-        Dim conexionBD As New SqlConnection(conexionHotelLive)
+        Dim conexionBD As New SqlConnection(conexionHotel)
         Dim resNomPais As String
 
         Dim sql As String
