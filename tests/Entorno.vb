@@ -1,0 +1,54 @@
+Imports Mono.Data.Sqlite
+
+''' <summary>
+''' Lays the files that the program reads, as SQLite files under a temporary folder that the Jet
+''' stand-in takes as the root of the drives (UNIDADES_JET).
+''' </summary>
+Module Entorno
+
+    Public ReadOnly Raiz As String = CrearRaiz()
+
+    Private Function CrearRaiz() As String
+        Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "pruebas-tarifas-" & Process.GetCurrentProcess().Id)
+        IO.Directory.CreateDirectory(carpeta)
+        Environment.SetEnvironmentVariable("UNIDADES_JET", carpeta)
+        Return carpeta
+    End Function
+
+    ''' <summary>
+    ''' Creates the file anew from one of the program's scripts (copied beside the tests).
+    ''' </summary>
+    Public Function CrearBase(ByVal ruta As String, ByVal script As String) As String
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(ruta))
+        IO.File.Delete(ruta)
+        Ejecutar(ruta, IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, script)))
+        Return ruta
+    End Function
+
+    ''' <summary>
+    ''' Runs the SQL on the file, with the values bound to @p0, @p1 ...
+    ''' </summary>
+    Public Sub Ejecutar(ByVal ruta As String, ByVal sql As String, ParamArray valores() As Object)
+        Using cn As New SqliteConnection("Data Source=" & ruta)
+            cn.Open()
+            Using comando As New SqliteCommand(sql, cn)
+                For i As Integer = 0 To valores.Length - 1
+                    comando.Parameters.AddWithValue("@p" & i, valores(i))
+                Next
+                comando.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Lays C:\brirerel.mdb with Cod '1' on the drive (none when letra is Nothing), and that
+    ''' drive's INFHSYS.mdb with the server and catalog (none when servidor is Nothing).
+    ''' </summary>
+    Public Sub LaborAccess(ByVal letra As String, ByVal servidor As String, ByVal catalogo As String)
+        Dim brirerel As String = CrearBase(IO.Path.Combine(Raiz, "C", "brirerel.mdb"), "brirerel.sql")
+        If letra IsNot Nothing Then Ejecutar(brirerel, "INSERT INTO brirerel VALUES ('1', @p0)", letra)
+        Dim infhsys As String = CrearBase(IO.Path.Combine(Raiz, If(letra, "C"), "brirerel", "INFHSYS.mdb"), "INFHSYS.sql")
+        If servidor IsNot Nothing Then Ejecutar(infhsys, "INSERT INTO con VALUES (@p0, @p1)", servidor, catalogo)
+    End Sub
+
+End Module
