@@ -7,12 +7,48 @@ Imports Mono.Data.Sqlite
 Module Entorno
 
     Public ReadOnly Raiz As String = CrearRaiz()
+    Public ReadOnly BaseHotel As String = IO.Path.Combine(Raiz, "hotel.db")
+    Private ReadOnly Puerto As Integer = IniciarServidor()
 
     Private Function CrearRaiz() As String
         Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "pruebas-tarifas-" & Process.GetCurrentProcess().Id)
         IO.Directory.CreateDirectory(carpeta)
         Environment.SetEnvironmentVariable("UNIDADES_JET", carpeta)
         Return carpeta
+    End Function
+
+    ''' <summary>
+    ''' Starts the SQL Server stand-in on a free loopback port, over a new hotel database.
+    ''' </summary>
+    Private Function IniciarServidor() As Integer
+        CrearBase(BaseHotel, "BaseDatosHotel.sql")
+        Dim libre As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        libre.Start()
+        Dim numero As Integer = CType(libre.LocalEndpoint, Net.IPEndPoint).Port
+        libre.Stop()
+        Dim hilo As New Threading.Thread(Sub() ServidorSql.ServidorSql.Main({numero.ToString(), BaseHotel})) With {.IsBackground = True}
+        hilo.Start()
+        Threading.Thread.Sleep(500)
+        Return numero
+    End Function
+
+    ''' <summary>
+    ''' Points the Access files at the stand-in and empties the hotel's tables.
+    ''' </summary>
+    Public Sub PrepararHotel()
+        LaborAccess("D", "127.0.0.1," & Puerto, "HOTEL")
+        Ejecutar(BaseHotel, "DELETE FROM Emp; DELETE FROM TAR; DELETE FROM Resc; DELETE FROM Cab; " &
+                 "DELETE FROM NTar; DELETE FROM NtarT; DELETE FROM NtarC; DELETE FROM NtarP")
+    End Sub
+
+    ''' <summary>
+    ''' Shows a new FrmInicio, whose Load reads the files and the database. It is never closed:
+    ''' closing it ends the process.
+    ''' </summary>
+    Public Function AbrirFormulario() As FrmInicio
+        Dim frm As New FrmInicio
+        frm.Show()
+        Return frm
     End Function
 
     ''' <summary>

@@ -1,0 +1,19 @@
+Public Class InicioPruebas
+
+    <Fact>
+    Public Sub Load_muestra_el_hotel_y_la_fecha_del_sistema()
+        PrepararHotel()
+        Ejecutar(BaseHotel, "INSERT INTO Emp (EmpCod, EmpCom, EmpAno, EmpDia) VALUES ('XAME1', 'HOTEL MIRAMAR', '2024', '0315')")
+        Dim frm As FrmInicio = AbrirFormulario()
+        Assert.Equal("HOTEL MIRAMAR", frm.Label1.Text)
+        Assert.Equal("20240315", Fecha_Sistema)
+    End Sub
+
+    <Fact>
+    Public Sub Load_sin_Emp_XAME1()
+        PrepararHotel()
+        Ejecutar(BaseHotel, "INSERT INTO Emp (EmpCod, EmpCom, EmpAno, EmpDia) VALUES ('XAME2', 'OTRO', '2024', '0315')")
+        Assert.Equal("No hay Registro Emp", AbrirFormulario().Label1.Text)
+    End Sub
+
+End Class
