@@ -37,7 +37,7 @@ Module Entorno
     ''' </summary>
     Public Sub PrepararHotel()
         LaborAccess("D", "127.0.0.1," & Puerto, "HOTEL")
-        Ejecutar(BaseHotel, "DELETE FROM Emp; DELETE FROM TAR; DELETE FROM Resc; DELETE FROM Cab; " &
+        Ejecutar(BaseHotel, "DROP TRIGGER IF EXISTS NoSeGraba; DELETE FROM Emp; DELETE FROM TAR; DELETE FROM Resc; DELETE FROM Cab; " &
                  "DELETE FROM NTar; DELETE FROM NtarT; DELETE FROM NtarC; DELETE FROM NtarP")
     End Sub
 
@@ -49,6 +49,43 @@ Module Entorno
         Dim frm As New FrmInicio
         frm.Show()
         Return frm
+    End Function
+
+    ''' <summary>
+    ''' Runs the action (a click, a Show) while a timer closes each message box that it shows, and
+    ''' returns their texts.
+    ''' </summary>
+    Public Function ConMensajes(ByVal accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer With {.Interval = 50}
+        AddHandler reloj.Tick, Sub()
+                                   For Each mensaje As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) Not TypeOf f Is FrmInicio).ToList()
+                                       textos.Add(mensaje.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mensaje))
+                                       mensaje.Close()
+                                   Next
+                               End Sub
+        reloj.Start()
+        accion()
+        reloj.Stop()
+        Return textos
+    End Function
+
+    ''' <summary>
+    ''' The rows of a query on the hotel database, each as its values joined by "|".
+    ''' </summary>
+    Public Function Leer(ByVal sql As String) As List(Of String)
+        Dim filas As New List(Of String)
+        Using cn As New SqliteConnection("Data Source=" & BaseHotel)
+            cn.Open()
+            Using lector As SqliteDataReader = New SqliteCommand(sql, cn).ExecuteReader()
+                While lector.Read()
+                    Dim valores(lector.FieldCount - 1) As Object
+                    lector.GetValues(valores)
+                    filas.Add(String.Join("|", valores.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture))))
+                End While
+            End Using
+        End Using
+        Return filas
     End Function
 
     ''' <summary>

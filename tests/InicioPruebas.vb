@@ -16,4 +16,13 @@ Public Class InicioPruebas
         Assert.Equal("No hay Registro Emp", AbrirFormulario().Label1.Text)
     End Sub
 
+    <Fact>
+    Public Sub Load_sin_servidor_en_INFHSYS_lo_avisa()
+        PrepararHotel()
+        LaborAccess("D", Nothing, Nothing)
+        Dim frm As New FrmInicio
+        Assert.Equal({"No existe registro en el INFHSYS"}, ConMensajes(AddressOf frm.Show))
+        Assert.Equal("Label1", frm.Label1.Text)
+    End Sub
+
 End Class
