@@ -2,7 +2,7 @@ Public Class ConexionesPruebas
 
     <Fact>
     Public Sub La_letra_y_la_conexion_salen_de_los_ficheros()
-        LaborAccess("D", "127.0.0.1,14330", "HOTEL")
+        PrepararAccess("D", "127.0.0.1,14330", "HOTEL")
         leer_letra()
         Assert.Equal("D", letra_servidor)
         Dim respuesta As RespuestaOK = AsignarConexiones(letra_servidor)
@@ -12,7 +12,7 @@ Public Class ConexionesPruebas
 
     <Fact>
     Public Sub Sin_filas_la_letra_es_C_y_con_vacia_da_error()
-        LaborAccess(Nothing, Nothing, Nothing)
+        PrepararAccess(Nothing, Nothing, Nothing)
         conexionHotel = "anterior"
         leer_letra()
         Assert.Equal("C", letra_servidor)

@@ -36,7 +36,7 @@ Module Entorno
     ''' Points the Access files at the stand-in and empties the hotel's tables.
     ''' </summary>
     Public Sub PrepararHotel()
-        LaborAccess("D", "127.0.0.1," & Puerto, "HOTEL")
+        PrepararAccess("D", "127.0.0.1," & Puerto, "HOTEL")
         Ejecutar(BaseHotel, "DROP TRIGGER IF EXISTS NoSeGraba; DELETE FROM Emp; DELETE FROM TAR; DELETE FROM Resc; DELETE FROM Cab; " &
                  "DELETE FROM NTar; DELETE FROM NtarT; DELETE FROM NtarC; DELETE FROM NtarP")
     End Sub
@@ -117,7 +117,7 @@ Module Entorno
     ''' Lays C:\brirerel.mdb with Cod '1' on the drive (none when letra is Nothing), and that
     ''' drive's INFHSYS.mdb with the server and catalog (none when servidor is Nothing).
     ''' </summary>
-    Public Sub LaborAccess(ByVal letra As String, ByVal servidor As String, ByVal catalogo As String)
+    Public Sub PrepararAccess(ByVal letra As String, ByVal servidor As String, ByVal catalogo As String)
         Dim brirerel As String = CrearBase(IO.Path.Combine(Raiz, "C", "brirerel.mdb"), "brirerel.sql")
         If letra IsNot Nothing Then Ejecutar(brirerel, "INSERT INTO brirerel VALUES ('1', @p0)", letra)
         Dim infhsys As String = CrearBase(IO.Path.Combine(Raiz, If(letra, "C"), "brirerel", "INFHSYS.mdb"), "INFHSYS.sql")

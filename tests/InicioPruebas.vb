@@ -19,7 +19,7 @@ Public Class InicioPruebas
     <Fact>
     Public Sub Load_sin_servidor_en_INFHSYS_lo_avisa()
         PrepararHotel()
-        LaborAccess("D", Nothing, Nothing)
+        PrepararAccess("D", Nothing, Nothing)
         Dim frm As New FrmInicio
         Assert.Equal({"No existe registro en el INFHSYS"}, ConMensajes(AddressOf frm.Show))
         Assert.Equal("Label1", frm.Label1.Text)

@@ -65,7 +65,8 @@ Public Module ServidorSql
                     End Select
                     Enviar(flujo, respuesta.ToArray())
                 Loop
-            Catch ex As IOException
+            Catch ex As Exception
+                ' The client went away, or sent what this stand-in does not speak: the connection ends.
             End Try
         End Using
     End Sub
