@@ -6,20 +6,23 @@ Public Class ExportacionPruebas
     ''' <summary>
     ''' The hotel on 15 March 2024, its window loaded and its tariffs listed.
     ''' </summary>
-    Private Function Cargar(ByVal ParamArray filas() As String) As FrmInicio
+    Private Function Cargar(ByVal ParamArray filas As Object()()) As FrmInicio
         PrepararHotel()
         Ejecutar(BaseHotel, "INSERT INTO Emp (EmpCod, EmpCom, EmpAno, EmpDia) VALUES ('XAME1', 'HOTEL MIRAMAR', '2024', '0315')")
-        For Each fila As String In filas
-            Ejecutar(BaseHotel, fila)
+        For Each fila As Object() In filas
+            Ejecutar(BaseHotel, fila(0), fila.Skip(1).ToArray())
         Next
         Dim frm As FrmInicio = AbrirFormulario()
         ConMensajes(AddressOf frm.btnCarga.PerformClick)
         Return frm
     End Function
 
-    Private Function Tar(ByVal nombre As String, ByVal desde As String, ByVal hasta As String, ByVal manual As String, ByVal precios As String) As String
-        Return ColumnasTar & "('" & nombre & "', '" & desde & "', '" & hasta & "', '" & manual & "', 2, 'D', '1', " & precios &
-            ", 'P', 10, 'S', 20, 'S', 5, 'N', 6, 'N')"
+    ''' <summary>
+    ''' A TAR row, as the SQL and its values: HH, HD, MP, PC, breakfast, lunch and dinner prices.
+    ''' </summary>
+    Private Function Tar(ByVal nombre As String, ByVal desde As String, ByVal hasta As String, ByVal manual As String, ByVal ParamArray precios() As Double) As Object()
+        Return New Object() {ColumnasTar & "(@p0, @p1, @p2, @p3, 2, 'D', '1', @p4, @p5, @p6, @p7, @p8, @p9, @p10, 'P', 10, 'S', 20, 'S', 5, 'N', 6, 'N')",
+                             nombre, desde, hasta, manual}.Concat(precios.Cast(Of Object)()).ToArray()
     End Function
 
     ''' <summary>
@@ -30,13 +33,13 @@ Public Class ExportacionPruebas
     <Fact>
     Public Sub Cargar_lista_las_manuales_confirmadas_y_las_normales_vigentes()
         Dim frm As FrmInicio = Cargar(
-            Tar("VERANO", "20240601", "20240630", "", "50, 60, 70, 80, 5, 10, 15"),
-            Tar("VERANO", "20240701", "20240831", "", "55, 65, 75, 85, 5, 10, 15"),
-            Tar("VIEJA", "20230101", "20231231", "", "50, 60, 70, 80, 5, 10, 15"),
-            Tar("MANUAL 85,5", "20240610", "20240614", "R100", "50, 60, 70, 80, 5, 10, 15"),
-            Tar("MANUAL 90", "20240610", "20240614", "R101", "50, 60, 70, 80, 5, 10, 15"),
-            Tar("GRUPO", "20240701", "20240704", "E7", "50, 60, 70, 80, 5, 10, 15"),
-            "INSERT INTO Resc VALUES (100, '0', '20240610', '20240615'), (101, '1', '20240610', '20240615')")
+            Tar("VERANO", "20240601", "20240630", "", 50, 60, 70, 80, 5, 10, 15),
+            Tar("VERANO", "20240701", "20240831", "", 55, 65, 75, 85, 5, 10, 15),
+            Tar("VIEJA", "20230101", "20231231", "", 50, 60, 70, 80, 5, 10, 15),
+            Tar("MANUAL 85,5", "20240610", "20240614", "R100", 50, 60, 70, 80, 5, 10, 15),
+            Tar("MANUAL 90", "20240610", "20240614", "R101", 50, 60, 70, 80, 5, 10, 15),
+            Tar("GRUPO", "20240701", "20240704", "E7", 50, 60, 70, 80, 5, 10, 15),
+            {"INSERT INTO Resc VALUES (100, '0', '20240610', '20240615'), (101, '1', '20240610', '20240615')"})
         Assert.Equal({"GRUPO/E7", "MANUAL 85,5/R100"}, frm.ListBox1.Items.Cast(Of String)())
         Assert.Equal({"VERANO"}, frm.ListBox2.Items.Cast(Of Object)().Select(Function(i) i.ToString()))
         Assert.False(frm.btnCarga.Enabled)
@@ -45,8 +48,8 @@ Public Class ExportacionPruebas
     <Fact>
     Public Sub Exportar_tarifas_escribe_temporadas_calendario_y_precios()
         Dim frm As FrmInicio = Cargar(
-            Tar("VERANO", "20240601", "20240630", "", "50, 60, 70, 80, 5, 10, 15"),
-            Tar("VERANO", "20240701", "20240831", "", "55, 65, 75, 85, 5, 10, 15"))
+            Tar("VERANO", "20240601", "20240630", "", 50, 60, 70, 80, 5, 10, 15),
+            Tar("VERANO", "20240701", "20240831", "", 55, 65, 75, 85, 5, 10, 15))
         Assert.Equal({"Exportacion realizada correctamente"}, ConMensajes(AddressOf frm.Button1.PerformClick))
         Assert.Equal({"1|VERANO|False|"}, Leer("SELECT IdTarifa, Nombre, Iva, Manual FROM NTar"))
         Assert.Equal({"1|1|TEMP 1|65280|0", "1|2|TEMP 2|65535|0"}, Leer("SELECT * FROM NtarT ORDER BY IdTemp"))
@@ -61,8 +64,8 @@ Public Class ExportacionPruebas
     <Fact>
     Public Sub Exportar_manuales_pone_el_precio_del_nombre_y_sube_las_comidas()
         Dim frm As FrmInicio = Cargar(
-            Tar("MANUAL 85,5", "20240610", "20240614", "R100", "50, 60, 70, 80, 12, 0, 20"),
-            "INSERT INTO Resc VALUES (100, '0', '20240610', '20240615')")
+            Tar("MANUAL 85,5", "20240610", "20240614", "R100", 50, 60, 70, 80, 12, 0, 20),
+            {"INSERT INTO Resc VALUES (100, '0', '20240610', '20240615')"})
         Assert.Equal({"Exportacion realizada correctamente"}, ConMensajes(AddressOf frm.Button2.PerformClick))
         Assert.Equal({"1|MANUAL 85,5|True|R100"}, Leer("SELECT IdTarifa, Nombre, Iva, Manual FROM NTar"))
         Assert.Equal({"1|1|TEMP 1|65280|0"}, Leer("SELECT * FROM NtarT"))
@@ -84,10 +87,10 @@ Public Class ExportacionPruebas
 
     <Fact>
     Public Sub Quince_periodos_se_exportan_y_dieciseis_se_avisan_y_se_saltan()
-        Dim filas As New List(Of String)
+        Dim filas As New List(Of Object())
         For dia As Integer = 1 To 16
-            filas.Add(Tar("LARGA", "202404" & dia.ToString("00"), "202404" & dia.ToString("00"), "", "50, 60, 70, 80, 5, 10, 15"))
-            If dia <= 15 Then filas.Add(Tar("QUINCE", "202405" & dia.ToString("00"), "202405" & dia.ToString("00"), "", "50, 60, 70, 80, 5, 10, 15"))
+            filas.Add(Tar("LARGA", "202404" & dia.ToString("00"), "202404" & dia.ToString("00"), "", 50, 60, 70, 80, 5, 10, 15))
+            If dia <= 15 Then filas.Add(Tar("QUINCE", "202405" & dia.ToString("00"), "202405" & dia.ToString("00"), "", 50, 60, 70, 80, 5, 10, 15))
         Next
         Dim frm As FrmInicio = Cargar(filas.ToArray())
         Assert.Equal({"Ha ocurrido un error al intentar grabar la tarifa: LARGA. Tiene 16 Periodos", "Exportacion realizada correctamente"}, ConMensajes(AddressOf frm.Button1.PerformClick))
@@ -100,9 +103,9 @@ Public Class ExportacionPruebas
     <Fact>
     Public Sub Una_tarifa_que_no_se_graba_se_avisa_y_sigue_la_siguiente()
         Dim frm As FrmInicio = Cargar(
-            Tar("ROTA", "20240601", "20240630", "", "50, 60, 70, 80, 5, 10, 15"),
-            Tar("VERANO", "20240601", "20240630", "", "50, 60, 70, 80, 5, 10, 15"),
-            "CREATE TRIGGER NoSeGraba BEFORE INSERT ON NTar WHEN NEW.Nombre = 'ROTA' BEGIN SELECT RAISE(ABORT, 'no se graba'); END")
+            Tar("ROTA", "20240601", "20240630", "", 50, 60, 70, 80, 5, 10, 15),
+            Tar("VERANO", "20240601", "20240630", "", 50, 60, 70, 80, 5, 10, 15),
+            {"CREATE TRIGGER NoSeGraba BEFORE INSERT ON NTar WHEN NEW.Nombre = 'ROTA' BEGIN SELECT RAISE(ABORT, 'no se graba'); END"})
         Dim mensajes As List(Of String) = ConMensajes(AddressOf frm.Button1.PerformClick)
         Assert.Equal(2, mensajes.Count)
         Assert.StartsWith("Ha ocurrido un error al intentar grabar la tarifa: ROTA'. Error:", mensajes(0))
@@ -114,8 +117,8 @@ Public Class ExportacionPruebas
     <Fact>
     Public Sub Manual_de_estancia_en_Andorra_conserva_los_precios_de_TAR()
         Dim frm As FrmInicio = Cargar(
-            Tar("MANUAL 85,5", "20240701", "20240704", "E7", "50, 60, 70, 80, 12, 0, 20"),
-            "INSERT INTO Cab VALUES (7, '20240701', '20240705')")
+            Tar("MANUAL 85,5", "20240701", "20240704", "E7", 50, 60, 70, 80, 12, 0, 20),
+            {"INSERT INTO Cab VALUES (7, '20240701', '20240705')"})
         frm.CheckAndorra.Checked = True
         Assert.Equal({"Exportacion realizada correctamente"}, ConMensajes(AddressOf frm.Button2.PerformClick))
         Assert.Equal({"1|4|20240701|20240704"}, Leer("SELECT IdTemp, COUNT(*), MIN(Fecha), MAX(Fecha) FROM NtarC WHERE IdTemp <> 0 GROUP BY IdTemp"))
