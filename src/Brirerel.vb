@@ -24,24 +24,27 @@ Public Class brirerel
         ' Establecemos la conexión con Access mediante OLE DB
         Dim cn As New OleDbConnection(rutaBrirerel)
         cn.Open()
+        Try
 
-        Dim cm As New OleDbCommand("SELECT unidad FROM brirerel WHERE Cod = ?", cn)
-        ' OLE DB binds ? parameters by position, so the name given here is ignored.
-        cm.Parameters.AddWithValue("@Cod", If(_IdPrograma, ""))
-        ' Ejecutamos la SQL
-        Dim lector As OleDbDataReader = cm.ExecuteReader
+            Dim cm As New OleDbCommand("SELECT unidad FROM brirerel WHERE Cod = ?", cn)
+            ' OLE DB binds ? parameters by position, so the name given here is ignored.
+            cm.Parameters.AddWithValue("@Cod", If(_IdPrograma, ""))
+            ' Ejecutamos la SQL
+            Dim lector As OleDbDataReader = cm.ExecuteReader
 
-        ' Mostramos el resultado
+            ' Mostramos el resultado
 
-        If lector.HasRows Then
-            lector.Read()
-            ObtenerLetraServidor = lector("unidad")
-        Else
-            ObtenerLetraServidor = "C"
-        End If
+            If lector.HasRows Then
+                lector.Read()
+                ObtenerLetraServidor = lector("unidad")
+            Else
+                ObtenerLetraServidor = "C"
+            End If
 
-        ' Cerramos la conexión
-        cn.Close()
+        Finally
+            ' Cerramos la conexión
+            cn.Close()
+        End Try
     End Function
 
 End Class

@@ -109,7 +109,8 @@ Public Class Emp
 
     ''' <summary>
     ''' Adds one to EmpRes, stores it back and returns it, e.g. EmpRes 1500 returns and saves
-    ''' "1501".
+    ''' "1501". If another caller changed EmpRes in between, nothing is saved and a message is
+    ''' returned instead.
     ''' </summary>
     Public Function DameNumerodeReserva() As String
         Dim conexionBD As New SqlConnection(conexionHotel)
@@ -145,12 +146,15 @@ Public Class Emp
                 resfecha = resNu
 
 
-                sql2 = "UPDATE Emp SET EmpRes = '" & resfecha & "' WHERE EmpCod = @COD"
+                ' The update only takes if EmpRes still holds the number read, so two callers
+                ' never get the same number.
+                sql2 = "UPDATE Emp SET EmpRes = '" & resfecha & "' WHERE EmpCod = @COD AND EmpRes = @ANT"
                 Dim comando2 As New SqlCommand(sql2, conexionBD)
                 comando2.Parameters.AddWithValue("@COD", If(_Clave, ""))
+                comando2.Parameters.AddWithValue("@ANT", resNu - 1)
 
                 ' Ejecutamos la SQL
-                comando2.ExecuteNonQuery()
+                If comando2.ExecuteNonQuery() = 0 Then resfecha = "Numero de reserva ya asignado"
 
             Else
                 resfecha = "No hay Registro Emp"

@@ -192,13 +192,17 @@ Public Class FrmInicio
             ' The season index picks its colours. Indices 0 to 12 have their own colours and
             ' higher ones fall to the Case Else value.
             Dim NTemporada As New NtarT(IdTar, I + 1, "TEMP " & (I + 1), DameColorFondo(I), DameColorLetra(I))
-            NTemporada.Insertar()
+            Respuesta = NTemporada.Insertar()
+            If Not Respuesta.Resultado Then
+                MessageBox.Show("Ha ocurrido un error al intentar grabar la tarifa: " & NombreTar & "'. Error:" & Respuesta.Mensaje, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
         Next
 
-        ' The first four characters of the first period's Desde are taken as the year. The
-        ' calendar runs from 1 January of that year to 31 December of the year after the current
-        ' one.
-        If NombreTar.Length >= 6 Then
+        ' A tariff whose name holds MANUAL has one season, and its calendar spans just that
+        ' period. For the others the first four characters of the first period's Desde are taken
+        ' as the year, and the calendar runs from 1 January of that year to 31 December of the
+        ' year after the current one.
+        If NombreTar.Length < 6 Then
             fechadesde = fechadesde.Substring(0, 4) & "0101"
             fechahasta = (Today.Year + 1).ToString & "1231"
         Else
@@ -318,7 +322,10 @@ Public Class FrmInicio
                         .Dto1NSobre = new_dr("Tar1nt")
                         .Dto2N = new_dr("Tar2n")
                         .Dto2NSobre = new_dr("Tar2nt")
-                        .Insertar()
+                        Dim Respuesta As RespuestaOK = .Insertar()
+                        If Not Respuesta.Resultado Then
+                            MessageBox.Show("Ha ocurrido un error al intentar grabar la tarifa: " & NombreTar & "'. Error:" & Respuesta.Mensaje, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        End If
                     End With
                 Next
             End If

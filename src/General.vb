@@ -121,22 +121,19 @@ Partial Module General
         ' Only the month and year of this result are used; the day is replaced on the next line,
         ' so where DateAdd lands never matters.
         ultimoMesAnterior = DateAdd(DateInterval.Month, -1, primerDia)
-        ' The text is built month/day/year, so Convert.ToDateTime reads it as intended only under
-        ' a culture that puts the month first.
-        ultimoMesAnterior = Convert.ToDateTime(ultimoMesAnterior.Month & "/" & DateTime.DaysInMonth(ultimoMesAnterior.Year, ultimoMesAnterior.Month) & "/" & ultimoMesAnterior.Year)
+        ultimoMesAnterior = New Date(ultimoMesAnterior.Year, ultimoMesAnterior.Month, DateTime.DaysInMonth(ultimoMesAnterior.Year, ultimoMesAnterior.Month))
         resul = cambiar_fecha(ultimoMesAnterior, 2, 0)
         QuitarUnMesaUnaFecha = resul
     End Function
 
     ''' <summary>
-    ''' Returns the first day of the month, e.g. 15 March 2024 gives 1 March 2024; cambiar_fecha is
-    ''' called with 0, 1 here, not 0, 2 as above.
+    ''' Returns the first day of the month, e.g. 15 March 2024 gives 1 March 2024.
     ''' </summary>
     Public Function PrimeraFechaMes(ByVal fechaString As String) As String
         Dim primerDia As Date
         Dim resul As String
-        primerDia = cambiar_fecha(fechaString, 0, 1)
-        primerDia = Convert.ToDateTime(primerDia.Month & "/1/" & primerDia.Year)
+        primerDia = cambiar_fecha(fechaString, 0, 2)
+        primerDia = New Date(primerDia.Year, primerDia.Month, 1)
         resul = cambiar_fecha(primerDia, 2, 0)
         PrimeraFechaMes = resul
     End Function

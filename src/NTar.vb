@@ -114,8 +114,8 @@ Public Class NTar
 
 
     ''' <summary>
-    ''' Highest IdTarifa in NTar, or 0 when the table is empty or the query fails; a failed Open is
-    ''' not caught.
+    ''' Highest IdTarifa in NTar, or 0 when the table is empty; a failed query is thrown on, so
+    ''' that Insertar reports it instead of reusing a number.
     ''' </summary>
     Function Ultimo() As Long
         Dim conexionBD As New SqlConnection(conexionHotel)
@@ -144,7 +144,8 @@ Public Class NTar
             comando = Nothing
 
         Catch ex As Exception
-            ultimoN = 0
+            conexionBD.Close()
+            Throw
 
         End Try
 

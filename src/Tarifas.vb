@@ -293,18 +293,21 @@ Public Class Tarifas
         Dim sSql As String
 
         mconexion.Open()
+        Try
 
-        sSql = "SELECT DISTINCT TarNom, Manual FROM TAR " _
-               & "WHERE Manual <> '' AND TARFIN >= @fdesde" _
-               & " ORDER BY TARNOM, Manual"
+            sSql = "SELECT DISTINCT TarNom, Manual FROM TAR " _
+                   & "WHERE Manual <> '' AND TARFIN >= @fdesde" _
+                   & " ORDER BY TARNOM, Manual"
 
-        sdata = New SqlClient.SqlDataAdapter(sSql, mconexion)
-        ' Nothing becomes an empty string, so the filter then compares TARFIN against ''.
-        sdata.SelectCommand.Parameters.AddWithValue("@fdesde", If(fdesde, ""))
-        sdata.Fill(midtset, "Tarifas")
+            sdata = New SqlClient.SqlDataAdapter(sSql, mconexion)
+            ' Nothing becomes an empty string, so the filter then compares TARFIN against ''.
+            sdata.SelectCommand.Parameters.AddWithValue("@fdesde", If(fdesde, ""))
+            sdata.Fill(midtset, "Tarifas")
 
-        sdata = Nothing
-        mconexion.Close()
+            sdata = Nothing
+        Finally
+            mconexion.Close()
+        End Try
 
         Return midtset
 
@@ -320,17 +323,20 @@ Public Class Tarifas
         Dim sSql As String
 
         mconexion.Open()
+        Try
 
-        sSql = "SELECT DISTINCT TarNom FROM TAR " _
-               & "WHERE Manual = '' AND TARFIN >= @fdesde" _
-               & " ORDER BY TARNOM"
+            sSql = "SELECT DISTINCT TarNom FROM TAR " _
+                   & "WHERE Manual = '' AND TARFIN >= @fdesde" _
+                   & " ORDER BY TARNOM"
 
-        sdata = New SqlClient.SqlDataAdapter(sSql, mconexion)
-        sdata.SelectCommand.Parameters.AddWithValue("@fdesde", If(fdesde, ""))
-        sdata.Fill(midtset, "Tarifas")
+            sdata = New SqlClient.SqlDataAdapter(sSql, mconexion)
+            sdata.SelectCommand.Parameters.AddWithValue("@fdesde", If(fdesde, ""))
+            sdata.Fill(midtset, "Tarifas")
 
-        sdata = Nothing
-        mconexion.Close()
+            sdata = Nothing
+        Finally
+            mconexion.Close()
+        End Try
 
         Return midtset
 
@@ -347,26 +353,29 @@ Public Class Tarifas
         Dim sSql As String
 
         mconexion.Open()
+        Try
 
-        sSql = "SELECT DISTINCT TarNom FROM TAR WHERE "
-        Select Case tipo
-            Case "H"
-                sSql = sSql & "TartipoP = '1' AND "
-            Case "P"
-                sSql = sSql & "TartipoP = '0' AND "
-            Case Else
-                sSql = sSql & "TarTipoP <> '33' AND "
-        End Select
-        ' cadena is bound as a parameter, but a % or _ inside it still acts as a LIKE wildcard. An
-        ' empty or Nothing cadena matches every name.
-        sSql = sSql & "TarNom LIKE @cadena + '%' ORDER BY TarNom"
+            sSql = "SELECT DISTINCT TarNom FROM TAR WHERE "
+            Select Case tipo
+                Case "H"
+                    sSql = sSql & "TartipoP = '1' AND "
+                Case "P"
+                    sSql = sSql & "TartipoP = '0' AND "
+                Case Else
+                    sSql = sSql & "TarTipoP <> '33' AND "
+            End Select
+            ' cadena is bound as a parameter, but a % or _ inside it still acts as a LIKE wildcard. An
+            ' empty or Nothing cadena matches every name.
+            sSql = sSql & "TarNom LIKE @cadena + '%' ORDER BY TarNom"
 
-        sdata = New SqlClient.SqlDataAdapter(sSql, mconexion)
-        sdata.SelectCommand.Parameters.AddWithValue("@cadena", If(cadena, ""))
-        sdata.Fill(midtset, "Tarifas")
+            sdata = New SqlClient.SqlDataAdapter(sSql, mconexion)
+            sdata.SelectCommand.Parameters.AddWithValue("@cadena", If(cadena, ""))
+            sdata.Fill(midtset, "Tarifas")
 
-        sdata = Nothing
-        mconexion.Close()
+            sdata = Nothing
+        Finally
+            mconexion.Close()
+        End Try
 
         Return midtset
 
@@ -447,52 +456,54 @@ Public Class Tarifas
         Dim mconexion As New SqlClient.SqlConnection(conexionHotel)
         Dim mcommand As SqlClient.SqlCommand
         mconexion.Open()
+        Try
 
-        mcommand = New SqlClient.SqlCommand("SELECT * FROM Tar WHERE TarNom = @nombre" & _
-                                                " order by TarIni, TarFin", mconexion)
-        mcommand.Parameters.AddWithValue("@nombre", If(Nombre, ""))
-        Dim mreader As SqlClient.SqlDataReader
-        mreader = mcommand.ExecuteReader
+            mcommand = New SqlClient.SqlCommand("SELECT * FROM Tar WHERE TarNom = @nombre" & _
+                                                    " order by TarIni, TarFin", mconexion)
+            mcommand.Parameters.AddWithValue("@nombre", If(Nombre, ""))
+            Dim mreader As SqlClient.SqlDataReader
+            mreader = mcommand.ExecuteReader
 
-        If mreader.HasRows = True Then
+            If mreader.HasRows = True Then
 
-            Resultado = True
+                Resultado = True
 
-            ' Rows come ordered by TarIni, TarFin and each one overwrites the fields, so the last
-            ' period read wins. Example: with periods A then B, the fields end up holding B's
-            ' values.
-            While mreader.Read
+                ' Rows come ordered by TarIni, TarFin and each one overwrites the fields, so the last
+                ' period read wins. Example: with periods A then B, the fields end up holding B's
+                ' values.
+                While mreader.Read
 
-                ' Every column read here must be non-NULL, because a DBNull cannot be converted to
-                ' Double or String and throws.
-                _HH = mreader("TarHH")
-                _HD = mreader("TarHD")
-                _MP = mreader("TarMP")
-                _PC = mreader("TarPC")
+                    ' Every column read here must be non-NULL, because a DBNull cannot be converted to
+                    ' Double or String and throws.
+                    _HH = mreader("TarHH")
+                    _HD = mreader("TarHD")
+                    _MP = mreader("TarMP")
+                    _PC = mreader("TarPC")
 
 
-                _TipoDto = mreader("TarClave")
-                _Dto3P = mreader("Tar3p")
-                _Dto3PTipo = mreader("Tar3pt")
-                _Dto4P = mreader("Tar4p")
-                _Dto4PTipo = mreader("Tar4pt")
-                _Dto1N = mreader("Tar1n")
-                _Dto1NTipo = mreader("Tar1nt")
-                _Dto2N = mreader("Tar2n")
-                _Dto2NTipo = mreader("Tar2nt")
+                    _TipoDto = mreader("TarClave")
+                    _Dto3P = mreader("Tar3p")
+                    _Dto3PTipo = mreader("Tar3pt")
+                    _Dto4P = mreader("Tar4p")
+                    _Dto4PTipo = mreader("Tar4pt")
+                    _Dto1N = mreader("Tar1n")
+                    _Dto1NTipo = mreader("Tar1nt")
+                    _Dto2N = mreader("Tar2n")
+                    _Dto2NTipo = mreader("Tar2nt")
 
-                _Desayuno = mreader("TarDes")
-                _Almuerzo = mreader("TarCom")
-                _Cena = mreader("TarCena")
+                    _Desayuno = mreader("TarDes")
+                    _Almuerzo = mreader("TarCom")
+                    _Cena = mreader("TarCena")
 
-                ' TarTipoP is the same code that leertodas filters on.
-                _TipoTarifa = mreader("TarTipoP")
-            End While
-        End If
+                    ' TarTipoP is the same code that leertodas filters on.
+                    _TipoTarifa = mreader("TarTipoP")
+                End While
+            End If
 
-        mreader = Nothing
-
-        mconexion.Close()
+            mreader = Nothing
+        Finally
+            mconexion.Close()
+        End Try
 
         Return Resultado
     End Function
@@ -548,8 +559,8 @@ Public Class Tarifas
     End Function
 
     ''' <summary>
-    ''' Always returns exactly one period. It comes from the reservation when tipo is "R" and, for
-    ''' any other tipo, from the stay named by Numero.
+    ''' Returns one period, or Nothing when the reservation or stay has no dates. It comes from the
+    ''' reservation when tipo is "R" and, for any other tipo, from the stay named by Numero.
     ''' </summary>
     Public Function DamePeriodosManualNuevo(ByVal tipo As String, ByVal Numero As String) As Periodo()
         Dim fechas As New Fechas
@@ -571,6 +582,7 @@ Public Class Tarifas
             mperiodo.Hasta = fechas.Hasta
         End If
 
+        If mperiodo.Desde Is Nothing Then Return Nothing
         mArticulos(0) = mperiodo
 
         Return mArticulos

@@ -125,4 +125,14 @@ Public Class ExportacionPruebas
         Assert.Equal({"50|60|70|80|12|0|20"}, Leer("SELECT TarHH, TarHD, TarMP, TarPC, TarDes, TarCom, TarCen FROM NtarP"))
     End Sub
 
+    <Fact>
+    Public Sub Manual_de_una_estancia_que_no_esta_se_salta()
+        Dim frm As FrmInicio = Cargar(
+            Tar("GRUPO", "20240701", "20240704", "E8", 50, 60, 70, 80, 5, 10, 15),
+            Tar("MANUAL 85,5", "20240701", "20240704", "E7", 50, 60, 70, 80, 12, 0, 20),
+            {"INSERT INTO Cab VALUES (7, '20240701', '20240705')"})
+        Assert.Equal({"Exportacion realizada correctamente"}, ConMensajes(AddressOf frm.Button2.PerformClick))
+        Assert.Equal({"1|MANUAL 85,5"}, Leer("SELECT IdTarifa, Nombre FROM NTar"))
+    End Sub
+
 End Class

@@ -25,4 +25,16 @@ Public Class InicioPruebas
         Assert.Equal("Label1", frm.Label1.Text)
     End Sub
 
+    <Fact>
+    Public Sub Numeros_de_reserva_pedidos_a_la_vez_no_se_repiten()
+        PrepararHotel()
+        Ejecutar(BaseHotel, "INSERT INTO Emp (EmpCod, EmpCom, EmpAno, EmpDia, EmpRes) VALUES ('XAME1', 'HOTEL MIRAMAR', '2024', '0315', 1500)")
+        AbrirFormulario()
+        Dim numeros As New Concurrent.ConcurrentBag(Of String)
+        Parallel.For(0, 200, Sub(i) numeros.Add(New Emp("XAME1").DameNumerodeReserva()))
+        Dim dados As List(Of String) = numeros.Where(Function(n) IsNumeric(n)).ToList()
+        Assert.Equal(dados.Count, dados.Distinct().Count())
+        Assert.Equal({CStr(1500 + dados.Count)}, Leer("SELECT EmpRes FROM Emp"))
+    End Sub
+
 End Class

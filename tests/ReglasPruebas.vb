@@ -7,6 +7,12 @@ Public Class ReglasPruebas
     End Sub
 
     <Fact>
+    Public Sub Primer_dia_del_mes_y_ultimo_del_mes_anterior()
+        Assert.Equal("20240301", PrimeraFechaMes("20240315"))
+        Assert.Equal("20240229", QuitarUnMesaUnaFecha("20240315"))
+    End Sub
+
+    <Fact>
     Public Sub Cambiar_fecha_0_a_2_se_lee_como_fecha()
         ' NTarC turns this text into a Date under the Spanish regional settings.
         Dim d As Date = cambiar_fecha("20240315", 0, 2)
