@@ -114,8 +114,8 @@ Public Class NTar
 
 
     ''' <summary>
-    ''' Highest IdTarifa in NTar, or 0 when the table is empty; a failed query is thrown on, so
-    ''' that Insertar reports it instead of reusing a number.
+    ''' Highest IdTarifa in NTar, or 0 when the table is empty. A failed query is thrown on, so that
+    ''' Insertar reports it instead of reusing a number; a failed Open is not caught either.
     ''' </summary>
     Function Ultimo() As Long
         Dim conexionBD As New SqlConnection(conexionHotel)
