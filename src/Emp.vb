@@ -114,10 +114,10 @@ Public Class Emp
     ''' </summary>
     Public Function DameNumerodeReserva() As String
         Dim conexionBD As New SqlConnection(conexionHotel)
-        Dim resfecha As String
+        Dim resNumero As String
 
         Dim sql, sql2 As String
-        resfecha = ""
+        resNumero = ""
 
         ' Abrimos la conexión
         conexionBD.Open()
@@ -143,32 +143,32 @@ Public Class Emp
                 lector.Close()
                 lector = Nothing
                 comando.Dispose()
-                resfecha = resNu
+                resNumero = resNu
 
 
                 ' The update only takes if EmpRes still holds the number read, so two callers
                 ' never get the same number.
-                sql2 = "UPDATE Emp SET EmpRes = '" & resfecha & "' WHERE EmpCod = @COD AND EmpRes = @ANT"
+                sql2 = "UPDATE Emp SET EmpRes = '" & resNumero & "' WHERE EmpCod = @COD AND EmpRes = @ANT"
                 Dim comando2 As New SqlCommand(sql2, conexionBD)
                 comando2.Parameters.AddWithValue("@COD", If(_Clave, ""))
                 comando2.Parameters.AddWithValue("@ANT", resNu - 1)
 
                 ' Ejecutamos la SQL
-                If comando2.ExecuteNonQuery() = 0 Then resfecha = "Numero de reserva ya asignado"
+                If comando2.ExecuteNonQuery() = 0 Then resNumero = "Numero de reserva ya asignado"
 
             Else
-                resfecha = "No hay Registro Emp"
+                resNumero = "No hay Registro Emp"
 
             End If
 
         Catch ex As Exception
-            resfecha = ex.Message
+            resNumero = ex.Message
 
         End Try
 
         conexionBD.Close()
         conexionBD.Dispose()
-        Return resfecha
+        Return resNumero
 
     End Function
 

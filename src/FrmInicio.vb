@@ -37,8 +37,8 @@ Public Class FrmInicio
         Dim New_ds As New DataSet
         Dim new_dr As DataRow
         Dim new_dr2 As DataRow
-        Dim NTar As New Tarifas
-        New_ds = NTar.leertodasManuales(Fecha_Sistema)
+        Dim Tar As New Tarifas
+        New_ds = Tar.leertodasManuales(Fecha_Sistema)
         ListBox1.Items.Clear()
 
         For Each new_dr In New_ds.Tables(0).Rows
@@ -58,8 +58,8 @@ Public Class FrmInicio
 
         Next
 
-        NTar = New Tarifas
-        New_ds = NTar.leertodasNOManuales(Fecha_Sistema)
+        Tar = New Tarifas
+        New_ds = Tar.leertodasNOManuales(Fecha_Sistema)
         ListBox2.Items.Clear()
         For Each new_dr2 In New_ds.Tables(0).Rows
             ListBox2.Items.Add(new_dr2("TarNom"))

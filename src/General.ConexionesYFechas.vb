@@ -11,26 +11,26 @@ Partial Module General
         InM = Nothing
     End Sub
     Public Function AsignarConexiones(ByVal unidad As String) As RespuestaOK
-        Dim Respuest As RespuestaOK = New RespuestaOK
+        Dim Respuesta As RespuestaOK = New RespuestaOK
         Try
             Dim MySys As sys
             ' leer_letra must run first; otherwise letra_servidor is Nothing and the path starts
             ' with ":\".
             conexionHsys = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & letra_servidor & ":\brirerel\INFHSYS.mdb;"
             MySys = New sys
-            Respuest = MySys.LeerDatosServidor
+            Respuesta = MySys.LeerDatosServidor
             ' On failure conexionHotel, servidorH and bdH keep whatever values they had before.
-            If Respuest.Resultado Then
+            If Respuesta.Resultado Then
                 servidorH = MySys.Servidor
                 bdH = MySys.bd
                 conexionHotel = "server=" & servidorH & ";uid=brirerel;password=YOUR_PASSWORD;database=" & bdH & ""
             End If
             MySys = Nothing
         Catch ex As Exception
-            Respuest.Resultado = False
-            Respuest.Mensaje = ex.Message
+            Respuesta.Resultado = False
+            Respuesta.Mensaje = ex.Message
         End Try
-        Return Respuest
+        Return Respuesta
     End Function
     '********************* formatos de fechas **************
     ' FORMATO_entrada...             FORMATO_salida

@@ -6,11 +6,11 @@ Public Class Reservas
     ''' </summary>
     Public Function ReservaConfirmada(ByVal IdReserva As Long) As Boolean
         Dim Resp As Boolean = False
-        Dim ConnectionString As New SqlClient.SqlConnection(General.conexionHotel)
-        ConnectionString.Open()
+        Dim conexionBD As New SqlClient.SqlConnection(General.conexionHotel)
+        conexionBD.Open()
         Try
             Dim SqlBuscar As New SqlClient.SqlCommand("SELECT RescEst FROM Resc WHERE " & _
-                                             "RescNum = @NUM", ConnectionString)
+                                             "RescNum = @NUM", conexionBD)
             SqlBuscar.Parameters.AddWithValue("@NUM", IdReserva)
             Dim Sr As SqlClient.SqlDataReader = SqlBuscar.ExecuteReader
             If Sr.HasRows Then
@@ -24,7 +24,7 @@ Public Class Reservas
         Catch ex As Exception
             Resp = False
         End Try
-        ConnectionString.Close()
+        conexionBD.Close()
         Return Resp
     End Function
 
@@ -36,11 +36,11 @@ Public Class Reservas
     Public Function DameFechasReserva(ByVal IdReserva As Long) As Fechas
         Dim Resp As Fechas
         Resp = New Fechas
-        Dim ConnectionString As New SqlClient.SqlConnection(General.conexionHotel)
-        ConnectionString.Open()
+        Dim conexionBD As New SqlClient.SqlConnection(General.conexionHotel)
+        conexionBD.Open()
         Try
             Dim SqlBuscar As New SqlClient.SqlCommand("SELECT RescIni, RescFin FROM Resc WHERE " & _
-                                             "RescNum = @NUM", ConnectionString)
+                                             "RescNum = @NUM", conexionBD)
             SqlBuscar.Parameters.AddWithValue("@NUM", IdReserva)
             Dim Sr As SqlClient.SqlDataReader = SqlBuscar.ExecuteReader
             If Sr.HasRows Then
@@ -55,7 +55,7 @@ Public Class Reservas
         Catch ex As Exception
             Resp = Nothing
         End Try
-        ConnectionString.Close()
+        conexionBD.Close()
         Return Resp
     End Function
 

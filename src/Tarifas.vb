@@ -530,7 +530,7 @@ Public Class Tarifas
             If mdataset Is Nothing Then Return Nothing
             ' The upper bound is Count - 1, so zero rows give a zero-length array rather than
             ' Nothing.
-            Dim mArticulos(mdataset.Tables(0).Rows.Count() - 1) As Periodo
+            Dim mPeriodos(mdataset.Tables(0).Rows.Count() - 1) As Periodo
             Dim mlinea As DataRow
             Dim mindice As Integer = -1
 
@@ -544,12 +544,12 @@ Public Class Tarifas
                 mperiodo.Desde = mlinea("TarIni")
                 mperiodo.Hasta = mlinea("TarFin")
 
-                mArticulos(mindice) = mperiodo
+                mPeriodos(mindice) = mperiodo
 
                 mperiodo = Nothing
             Next
 
-            Return mArticulos
+            Return mPeriodos
         Catch ex As Exception
             Return Nothing
         Finally
@@ -564,7 +564,7 @@ Public Class Tarifas
     ''' </summary>
     Public Function DamePeriodosManualNuevo(ByVal tipo As String, ByVal Numero As String) As Periodo()
         Dim fechas As New Fechas
-        Dim mArticulos(0) As Periodo
+        Dim mPeriodos(0) As Periodo
         Dim mperiodo As New Periodo
 
         ' Busco las fechas de la reserva/Estancia
@@ -575,17 +575,17 @@ Public Class Tarifas
             mperiodo.Desde = fechas.Desde
             mperiodo.Hasta = fechas.Hasta
         Else
-            Dim estacias As New Estancias
-            fechas = estacias.DameFechasEstancia(Numero)
+            Dim estancias As New Estancias
+            fechas = estancias.DameFechasEstancia(Numero)
 
             mperiodo.Desde = fechas.Desde
             mperiodo.Hasta = fechas.Hasta
         End If
 
         If mperiodo.Desde Is Nothing Then Return Nothing
-        mArticulos(0) = mperiodo
+        mPeriodos(0) = mperiodo
 
-        Return mArticulos
+        Return mPeriodos
     End Function
 
     ''' <summary>
@@ -609,7 +609,7 @@ Public Class Tarifas
             adapter.Fill(mdataset, "Periodos")
 
             If mdataset Is Nothing Then Return Nothing
-            Dim mArticulos(mdataset.Tables(0).Rows.Count() - 1) As Periodo
+            Dim mPeriodos(mdataset.Tables(0).Rows.Count() - 1) As Periodo
             Dim mlinea As DataRow
             Dim mindice As Integer = -1
 
@@ -621,12 +621,12 @@ Public Class Tarifas
                 mperiodo.Desde = mlinea("TarIni")
                 mperiodo.Hasta = mlinea("TarFin")
 
-                mArticulos(mindice) = mperiodo
+                mPeriodos(mindice) = mperiodo
 
                 mperiodo = Nothing
             Next
 
-            Return mArticulos
+            Return mPeriodos
         Catch ex As Exception
             Return Nothing
         Finally

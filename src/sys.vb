@@ -27,11 +27,11 @@ Public Class sys
     ''' </summary>
     Public Function LeerDatosServidor() As RespuestaOK
         Dim Resp As New RespuestaOK
-        Dim ConnectionString As New OleDb.OleDbConnection(General.conexionHsys)
+        Dim conexionBD As New OleDb.OleDbConnection(General.conexionHsys)
 
-        ConnectionString.Open()
+        conexionBD.Open()
         Try
-            Dim SqlBuscarTabla As New OleDb.OleDbCommand("SELECT ConServer, catalogo FROM con", ConnectionString)
+            Dim SqlBuscarTabla As New OleDb.OleDbCommand("SELECT ConServer, catalogo FROM con", conexionBD)
             Dim sr As OleDb.OleDbDataReader = SqlBuscarTabla.ExecuteReader()
             If sr.HasRows Then
                 sr.Read()
@@ -51,8 +51,8 @@ Public Class sys
             Resp.Resultado = False
             Resp.Mensaje = ex.Message
         End Try
-        ConnectionString.Close()
-        ConnectionString.Dispose()
+        conexionBD.Close()
+        conexionBD.Dispose()
         Return Resp
 
     End Function
