@@ -10,10 +10,9 @@ Public Class FrmInicio
     Private Sub FrmInicio_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
         Call leer_letra()
         CheckAndorra.Checked = False
-        Dim Respuesta As New RespuestaOK
         ' The hotel name and Fecha_Sistema are read only if the connections are set up. Otherwise
         ' Fecha_Sistema keeps its prior value for the later loads.
-        Respuesta = AsignarConexiones(letra_servidor)
+        Dim Respuesta As RespuestaOK = AsignarConexiones(letra_servidor)
 
         If Respuesta.Resultado Then
             Call Leer_nombre_hotel()
@@ -34,7 +33,7 @@ Public Class FrmInicio
 
    
     Private Sub btnCarga_Click(sender As System.Object, e As System.EventArgs) Handles btnCarga.Click
-        Dim New_ds As New DataSet
+        Dim New_ds As DataSet
         Dim new_dr As DataRow
         Dim new_dr2 As DataRow
         Dim Tar As New Tarifas
@@ -58,7 +57,6 @@ Public Class FrmInicio
 
         Next
 
-        Tar = New Tarifas
         New_ds = Tar.leertodasNOManuales(Fecha_Sistema)
         ListBox2.Items.Clear()
         For Each new_dr2 In New_ds.Tables(0).Rows
@@ -70,7 +68,7 @@ Public Class FrmInicio
     End Sub
 
     Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
-        Dim Respuesta As New RespuestaOK
+        Dim Respuesta As RespuestaOK
         Dim nombretarifa As String = ""
         Dim reserva As String = ""
         Dim valor As Integer = 0
@@ -126,7 +124,7 @@ Public Class FrmInicio
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim nombretarifa As String = ""
         Dim reserva As String = ""
-        Dim Respuesta As New RespuestaOK
+        Dim Respuesta As RespuestaOK
 
         Dim contador As Integer
         contador = ListBox2.Items.Count
@@ -188,11 +186,10 @@ Public Class FrmInicio
                 fechahasta = periodos(I).Hasta
             End If
 
-            Dim Respuesta As New RespuestaOK
             ' The season index picks its colours. Indices 0 to 12 have their own colours and
             ' higher ones fall to the Case Else value.
             Dim NTemporada As New NtarT(IdTar, I + 1, "TEMP " & (I + 1), DameColorFondo(I), DameColorLetra(I))
-            Respuesta = NTemporada.Insertar()
+            Dim Respuesta As RespuestaOK = NTemporada.Insertar()
             If Not Respuesta.Resultado Then
                 MessageBox.Show("Ha ocurrido un error al intentar grabar la tarifa: " & NombreTar & "'. Error:" & Respuesta.Mensaje, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
@@ -229,7 +226,7 @@ Public Class FrmInicio
 
         For I = 0 To periodos.Length - 1
             Dim Tar As New Tarifas
-            Dim new_ds As New DataSet
+            Dim new_ds As DataSet
             If ReservaEstancia = "" Then
                 new_ds = Tar.DameTarifaEntreFechas(NombreTar, periodos(I).Desde, periodos(I).Hasta)
             Else

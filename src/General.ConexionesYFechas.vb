@@ -23,7 +23,7 @@ Partial Module General
             If Respuesta.Resultado Then
                 servidorH = MySys.Servidor
                 bdH = MySys.bd
-                conexionHotel = "server=" & servidorH & ";uid=brirerel;password=YOUR_PASSWORD;database=" & bdH & ""
+                conexionHotel = "server=" & servidorH & ";uid=brirerel;password=YOUR_PASSWORD;database=" & bdH
             End If
             MySys = Nothing
         Catch ex As Exception
@@ -122,7 +122,6 @@ Partial Module General
         fechaDMA = cambiar_fecha(fechaAMD, 0, 2)
         fechaDMA = fechaDMA.AddDays(-1)
         ' Capital MM is the month; lowercase mm would be minutes.
-        Dim FechalevaraAMD As String = fechaDMA.ToString("yyyyMMdd")
-        Return FechalevaraAMD
+        Return fechaDMA.ToString("yyyyMMdd")
     End Function
 End Module

@@ -116,14 +116,12 @@ Partial Module General
     ''' </summary>
     Public Function QuitarUnMesaUnaFecha(ByVal fechaString As String) As String
         Dim primerDia, ultimoMesAnterior As Date
-        Dim resul As String
         primerDia = cambiar_fecha(fechaString, 0, 2)
         ' Only the month and year of this result are used; the day is replaced on the next line,
         ' so where DateAdd lands never matters.
         ultimoMesAnterior = DateAdd(DateInterval.Month, -1, primerDia)
         ultimoMesAnterior = New Date(ultimoMesAnterior.Year, ultimoMesAnterior.Month, DateTime.DaysInMonth(ultimoMesAnterior.Year, ultimoMesAnterior.Month))
-        resul = cambiar_fecha(ultimoMesAnterior, 2, 0)
-        QuitarUnMesaUnaFecha = resul
+        QuitarUnMesaUnaFecha = cambiar_fecha(ultimoMesAnterior, 2, 0)
     End Function
 
     ''' <summary>
@@ -131,11 +129,9 @@ Partial Module General
     ''' </summary>
     Public Function PrimeraFechaMes(ByVal fechaString As String) As String
         Dim primerDia As Date
-        Dim resul As String
         primerDia = cambiar_fecha(fechaString, 0, 2)
         primerDia = New Date(primerDia.Year, primerDia.Month, 1)
-        resul = cambiar_fecha(primerDia, 2, 0)
-        PrimeraFechaMes = resul
+        PrimeraFechaMes = cambiar_fecha(primerDia, 2, 0)
     End Function
 
 End Module

@@ -563,7 +563,7 @@ Public Class Tarifas
     ''' reservation when tipo is "R" and, for any other tipo, from the stay named by Numero.
     ''' </summary>
     Public Function DamePeriodosManualNuevo(ByVal tipo As String, ByVal Numero As String) As Periodo()
-        Dim fechas As New Fechas
+        Dim fechas As Fechas
         Dim mPeriodos(0) As Periodo
         Dim mperiodo As New Periodo
 
