@@ -6,9 +6,9 @@ Partial Module General
     Public bdH As String
     Public Fecha_Sistema As String
     Public Sub leer_letra()
-        Dim InM As New brirerel("1")
-        letra_servidor = InM.ObtenerLetraServidor()
-        InM = Nothing
+        Dim MyBrirerel As New brirerel("1")
+        letra_servidor = MyBrirerel.ObtenerLetraServidor()
+        MyBrirerel = Nothing
     End Sub
     Public Function AsignarConexiones(ByVal unidad As String) As RespuestaOK
         Dim Respuesta As RespuestaOK = New RespuestaOK
